@@ -1,3 +1,7 @@
+Option Strict On
+Option Explicit On
+
+
 Namespace My
 
     Partial Friend Class MyApplication
@@ -13,7 +17,7 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = My.Forms.Form2
+            Me.MainForm = Global.belrevik_happy_new_year.Form2
         End Sub
     End Class
 End Namespace

@@ -1,7 +1,7 @@
 Namespace WindowsApplication1
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Form2
-    Inherits WindowsApplication1.PerPixelAlphaForm
+    Inherits belrevik_happy_new_year.PerPixelAlphaForm
 
     'Form 覆寫 Dispose 以清除元件清單。
     <System.Diagnostics.DebuggerNonUserCode()> _
