@@ -14,9 +14,9 @@ namespace SnowStandIn
         {
             // The settings tool passes the picture's path unquoted, so a path with spaces arrives
             // in several parts.
-            var picture = new PictureBox { Image = Image.FromFile(string.Join(" ", args)), SizeMode = PictureBoxSizeMode.AutoSize };
-            var form = new Form { Text = "belrevik happy new year snow", AutoSize = true };
-            form.Controls.Add(picture);
+            var image = Image.FromFile(string.Join(" ", args));
+            var form = new Form { Text = "belrevik happy new year snow", ClientSize = image.Size };
+            form.Controls.Add(new PictureBox { Image = image, Dock = DockStyle.Fill });
             Application.Run(form);
         }
     }
