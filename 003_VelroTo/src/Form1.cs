@@ -644,12 +644,12 @@ namespace VelroTo
         {
             // Picks the default image shipped next to the exe; if that file is absent the start
             // button stays disabled through TextChanged.
-            TextBox1.Text = Application.StartupPath + @"\snow.png";
+            TextBox1.Text = Path.Combine(Application.StartupPath, "snow.png");
         }
 
         private void PictureBox2_Click(object sender, EventArgs e)
         {
-            TextBox2.Text = Application.StartupPath + @"\elka.png";
+            TextBox2.Text = Path.Combine(Application.StartupPath, "elka.png");
         }
     }
 }

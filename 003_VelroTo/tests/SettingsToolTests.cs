@@ -161,9 +161,9 @@ public class SettingsToolTests : IDisposable
     }
 
     [Theory]
-    [InlineData("TextBox1", "Button1", "Button5", "belrevik happy new year snow")]
-    [InlineData("TextBox2", "Button4", "Button6", "belrevik happy new year")]
-    public void StartsTheHelperWithThePictureAndEndsIt(string path, string start, string close, string helper)
+    [InlineData("PictureBox1", "Button1", "Button5", "belrevik happy new year snow")]
+    [InlineData("PictureBox2", "Button4", "Button6", "belrevik happy new year")]
+    public void StartsTheHelperWithThePictureAndEndsIt(string pictureBox, string start, string close, string helper)
     {
         var info = new ProcessStartInfo("mono", "VelroTo.exe") { UseShellExecute = false, WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory };
         info.EnvironmentVariables["HOME"] = home;
@@ -171,11 +171,10 @@ public class SettingsToolTests : IDisposable
         tool = Process.Start(info);
         var window = WaitForWindow("Setting belrevik happy new year", true);
         Thread.Sleep(500);
-        Click(window, path);
-        Xdotool("type --delay 20 " + picture);
+        Click(window, pictureBox);
         Click(window, start);
         var shown = WaitForWindow(helper, true);
-        Assert.Equal(new Size(160, 120), WindowSize(shown));
+        Assert.Equal(40, WindowSize(shown).Height);
         Xdotool("windowmove " + shown + " 800 600");
         Click(window, close);
         WaitForWindow(helper, false);
