@@ -189,6 +189,13 @@ Public Class PictureWindowTests
         Assert.Equal(moved.Location, Geometry(FindWindow()).Location)
     End Sub
 
+    <Fact>
+    Public Sub OpensAtAStoredPositionOnTheScreenEdge()
+        Seed("X", "0", "Y", "50")
+        Start(MakePicture("red.png", 120, 80, Color.Red))
+        Assert.Equal(New Point(0, 50), Geometry(FindWindow()).Location)
+    End Sub
+
     <Theory>
     <InlineData("0")>
     <InlineData("1")>

@@ -51,7 +51,7 @@ Public Class Form1
     Private Sub prover()
         Label1.Text = "Проверка реестра"
         ' A missing value reads back as Nothing and is written with the default.
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "animation", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "animation", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "animation", 0)
             ' oshib only ever goes from 0 to 1 here. It records that at least one value was
             ' rewritten, and Form1_Load reads it after prover returns.
@@ -62,7 +62,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "animation", 0)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Animation Interval", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Animation Interval", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Animation Interval", 500, Microsoft.Win32.RegistryValueKind.DWord)
             oshib = 1
         End If
@@ -75,7 +75,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Animation Interval", 500, Microsoft.Win32.RegistryValueKind.DWord)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "FormJalvezo", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "FormJalvezo", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "FormJalvezo", 0)
             oshib = 1
         End If
@@ -87,7 +87,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "FormJalvezo", 0)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", 255)
             oshib = 1
         End If
@@ -99,7 +99,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", 255)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity snow", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity snow", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity snow", 255)
             oshib = 1
         End If
@@ -111,7 +111,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity snow", 255)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "speed snow", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "speed snow", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "speed snow", 100)
             oshib = 1
         End If
@@ -123,7 +123,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "speed snow", 100)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost pick", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost pick", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost pick", 0)
             oshib = 1
         End If
@@ -135,7 +135,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost pick", 0)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost snow", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost snow", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost snow", 0)
             oshib = 1
         End If
@@ -147,7 +147,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "topmost snow", 0)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", 200)
             oshib = 1
         End If
@@ -161,7 +161,7 @@ Public Class Form1
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", 200)
             oshib = 1
         End If
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing) Is Nothing Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", 200)
             oshib = 1
         End If

@@ -53,10 +53,12 @@ Public Class SettingsCheckTests
         Assert.Equal(128, Stored("opacity snow"))
     End Sub
 
-    <Fact>
-    Public Sub LeavesValuesInRangeAsTheyAre()
-        Dim values() As Object = {"animation", 1, "Animation Interval", 300, "FormJalvezo", 1, "opacity pick", 100,
-                                  "opacity snow", 120, "speed snow", 50, "topmost pick", 1, "topmost snow", 1, "X", 10, "Y", 20}
+    <Theory>
+    <InlineData(1, 300, 50, 10)>
+    <InlineData(0, 0, 0, 0)>
+    Public Sub LeavesValuesInRangeAsTheyAre(flag As Integer, interval As Integer, speed As Integer, position As Integer)
+        Dim values() As Object = {"animation", flag, "Animation Interval", interval, "FormJalvezo", flag, "opacity pick", 100,
+                                  "opacity snow", 120, "speed snow", speed, "topmost pick", flag, "topmost snow", flag, "X", position, "Y", position * 2}
         Seed(values)
         Assert.Equal("Проверка окончена.", RunCheck())
         For i = 0 To values.Length - 1 Step 2

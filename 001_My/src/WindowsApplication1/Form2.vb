@@ -49,7 +49,7 @@ Public Class Form2
         End Try
         ' Restore the position only when both X and Y exist. Otherwise the default start position
         ' stays.
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing) <> Nothing AndAlso My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing) <> Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing) IsNot Nothing AndAlso My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing) IsNot Nothing Then
             Me.Location = New Point(CInt(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing)), CInt(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing)))
         End If
     End Sub

@@ -53,8 +53,8 @@ Public Class Form2
 
             End Try
             ' Position is restored only when both X and Y are stored.
-            If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing) <> Nothing Then
-                If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing) <> Nothing Then
+            If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing) IsNot Nothing Then
+                If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing) IsNot Nothing Then
                     Me.Location = New Point(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "X", Nothing), My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Y", Nothing))
                 End If
             End If
