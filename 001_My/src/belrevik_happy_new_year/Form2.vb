@@ -87,7 +87,7 @@ Public Class Form2
                     Application.Exit()
                 End If
             Else
-                SetBitmap(bmp2, My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", 255))
+                SetBitmap(bmp2, If(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", 255), 255))
 
                 ' If no bitmap was loaded, reading bmp2's size throws and the outer Catch ends the
                 ' app.
