@@ -521,6 +521,7 @@ namespace VelroTo
             ofd.Filter = "Файл изображения (*.png)|*.png|Все файлы (*.*)|*.*";
             if (ofd.ShowDialog() == DialogResult.OK)
                 TextBox1.Text = ofd.FileName;
+            ofd.Dispose();
 
         }
 
@@ -573,6 +574,7 @@ namespace VelroTo
             ofd.Filter = "Файл изображения (*.png)|*.png|Все файлы (*.*)|*.*";
             if (ofd.ShowDialog() == DialogResult.OK)
                 TextBox2.Text = ofd.FileName;
+            ofd.Dispose();
         }
 
         private void CheckBox2_CheckedChanged(object sender, EventArgs e)
