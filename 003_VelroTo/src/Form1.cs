@@ -253,12 +253,12 @@ namespace VelroTo
             {
                 // The handler is moved from the old control to the new one, so replacing the
                 // control never leaves two subscriptions or one on a discarded control.
-                EventHandler value2 = PictureBox1_Click;
+                EventHandler eventHandler = PictureBox1_Click;
                 if (_PictureBox1 != null)
-                    _PictureBox1.Click -= value2;
+                    _PictureBox1.Click -= eventHandler;
                 _PictureBox1 = value;
                 if (_PictureBox1 != null)
-                    _PictureBox1.Click += value2;
+                    _PictureBox1.Click += eventHandler;
             }
         }
 
@@ -270,12 +270,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = Button1_Click;
+                EventHandler eventHandler = Button1_Click;
                 if (_Button1 != null)
-                    _Button1.Click -= value2;
+                    _Button1.Click -= eventHandler;
                 _Button1 = value;
                 if (_Button1 != null)
-                    _Button1.Click += value2;
+                    _Button1.Click += eventHandler;
             }
         }
 
@@ -287,12 +287,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = TextBox1_TextChanged;
+                EventHandler eventHandler = TextBox1_TextChanged;
                 if (_TextBox1 != null)
-                    _TextBox1.TextChanged -= value2;
+                    _TextBox1.TextChanged -= eventHandler;
                 _TextBox1 = value;
                 if (_TextBox1 != null)
-                    _TextBox1.TextChanged += value2;
+                    _TextBox1.TextChanged += eventHandler;
             }
         }
 
@@ -304,12 +304,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = Button2_Click;
+                EventHandler eventHandler = Button2_Click;
                 if (_Button2 != null)
-                    _Button2.Click -= value2;
+                    _Button2.Click -= eventHandler;
                 _Button2 = value;
                 if (_Button2 != null)
-                    _Button2.Click += value2;
+                    _Button2.Click += eventHandler;
             }
         }
 
@@ -321,12 +321,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = CheckBox1_CheckedChanged;
+                EventHandler eventHandler = CheckBox1_CheckedChanged;
                 if (_CheckBox1 != null)
-                    _CheckBox1.CheckedChanged -= value2;
+                    _CheckBox1.CheckedChanged -= eventHandler;
                 _CheckBox1 = value;
                 if (_CheckBox1 != null)
-                    _CheckBox1.CheckedChanged += value2;
+                    _CheckBox1.CheckedChanged += eventHandler;
             }
         }
 
@@ -338,12 +338,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = CheckBox2_CheckedChanged;
+                EventHandler eventHandler = CheckBox2_CheckedChanged;
                 if (_CheckBox2 != null)
-                    _CheckBox2.CheckedChanged -= value2;
+                    _CheckBox2.CheckedChanged -= eventHandler;
                 _CheckBox2 = value;
                 if (_CheckBox2 != null)
-                    _CheckBox2.CheckedChanged += value2;
+                    _CheckBox2.CheckedChanged += eventHandler;
             }
         }
 
@@ -355,12 +355,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = Button3_Click;
+                EventHandler eventHandler = Button3_Click;
                 if (_Button3 != null)
-                    _Button3.Click -= value2;
+                    _Button3.Click -= eventHandler;
                 _Button3 = value;
                 if (_Button3 != null)
-                    _Button3.Click += value2;
+                    _Button3.Click += eventHandler;
             }
         }
 
@@ -372,12 +372,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = TextBox2_TextChanged;
+                EventHandler eventHandler = TextBox2_TextChanged;
                 if (_TextBox2 != null)
-                    _TextBox2.TextChanged -= value2;
+                    _TextBox2.TextChanged -= eventHandler;
                 _TextBox2 = value;
                 if (_TextBox2 != null)
-                    _TextBox2.TextChanged += value2;
+                    _TextBox2.TextChanged += eventHandler;
             }
         }
 
@@ -389,12 +389,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = Button4_Click;
+                EventHandler eventHandler = Button4_Click;
                 if (_Button4 != null)
-                    _Button4.Click -= value2;
+                    _Button4.Click -= eventHandler;
                 _Button4 = value;
                 if (_Button4 != null)
-                    _Button4.Click += value2;
+                    _Button4.Click += eventHandler;
             }
         }
 
@@ -406,12 +406,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = PictureBox2_Click;
+                EventHandler eventHandler = PictureBox2_Click;
                 if (_PictureBox2 != null)
-                    _PictureBox2.Click -= value2;
+                    _PictureBox2.Click -= eventHandler;
                 _PictureBox2 = value;
                 if (_PictureBox2 != null)
-                    _PictureBox2.Click += value2;
+                    _PictureBox2.Click += eventHandler;
             }
         }
 
@@ -423,12 +423,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = Button5_Click;
+                EventHandler eventHandler = Button5_Click;
                 if (_Button5 != null)
-                    _Button5.Click -= value2;
+                    _Button5.Click -= eventHandler;
                 _Button5 = value;
                 if (_Button5 != null)
-                    _Button5.Click += value2;
+                    _Button5.Click += eventHandler;
             }
         }
 
@@ -440,12 +440,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = Button6_Click;
+                EventHandler eventHandler = Button6_Click;
                 if (_Button6 != null)
-                    _Button6.Click -= value2;
+                    _Button6.Click -= eventHandler;
                 _Button6 = value;
                 if (_Button6 != null)
-                    _Button6.Click += value2;
+                    _Button6.Click += eventHandler;
             }
         }
 
@@ -457,12 +457,12 @@ namespace VelroTo
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = Button7_Click;
+                EventHandler eventHandler = Button7_Click;
                 if (_Button7 != null)
-                    _Button7.Click -= value2;
+                    _Button7.Click -= eventHandler;
                 _Button7 = value;
                 if (_Button7 != null)
-                    _Button7.Click += value2;
+                    _Button7.Click += eventHandler;
             }
         }
 
@@ -502,14 +502,9 @@ namespace VelroTo
             }
             catch (Exception ex)
             {
-                
-                Exception ex1 = ex;
                 // A failed start, such as a missing helper exe, is shown to the user instead of
                 // ending the program.
-                Interaction.MsgBox(ex1.Message);
-                // Resets the Visual Basic Err state that the runtime sets when an exception is
-                // caught.
-                ProjectData.ClearProjectError();
+                Interaction.MsgBox(ex.Message);
             }
 
         }
@@ -561,10 +556,7 @@ namespace VelroTo
             }
             catch (Exception ex)
             {
-                
-                Exception ex1 = ex;
-                Interaction.MsgBox(ex1.Message);
-                ProjectData.ClearProjectError();
+                Interaction.MsgBox(ex.Message);
             }
         }
 
