@@ -1,7 +1,6 @@
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System;
-using System.Collections.Generic;
 using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
@@ -17,8 +16,6 @@ namespace VelroTo
     [DesignerGenerated()]
     public sealed class AboutBox1 : Form
     {
-        private static List<WeakReference> __ENCList = new List<WeakReference>();
-
         // Form overrides dispose to clean up the component list.
         [DebuggerNonUserCode()]
         protected override void Dispose(bool disposing)
@@ -284,11 +281,6 @@ namespace VelroTo
             // Load is hooked before InitializeComponent, so the captions set there replace the
             // placeholder texts the designer assigns.
             Load += AboutBox1_Load;
-            // Every instance is registered under a lock because the list is static and shared by
-            // all instances; only weak references are kept, so the list never keeps a closed
-            // dialog alive.
-            lock (__ENCList)
-                __ENCList.Add(new WeakReference(this));
             // This call is required by the Windows Form Designer.
             InitializeComponent();
         }
