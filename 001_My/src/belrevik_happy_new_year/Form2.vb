@@ -8,7 +8,7 @@ Public Class Form2
     Dim MouseDownY As Integer
     Dim myImage As Image
     Dim im_frame As Integer
-    Dim d
+    Dim frameDimension
     Dim i As Integer
 
     Private Sub Form2_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
@@ -63,16 +63,15 @@ Public Class Form2
                 If File.Exists(Command()) Then
                     myImage = Image.FromFile(Command())
 
-                    ' Frames are counted and selected along this first listed dimension, so d must
-                    ' be set before the timer starts.
-                    d = New FrameDimension(myImage.FrameDimensionsList(0))
+                    ' Frames are counted and selected along this first listed dimension, so
+                    ' frameDimension must be set before the timer starts.
+                    frameDimension = New FrameDimension(myImage.FrameDimensionsList(0))
 
 
-                    Dim n As Integer = myImage.GetFrameCount(d)
-                    im_frame = n
+                    im_frame = myImage.GetFrameCount(frameDimension)
                     Me.Width = myImage.Width
                     Me.Height = myImage.Height
-                    myImage.SelectActiveFrame(d, 0)
+                    myImage.SelectActiveFrame(frameDimension, 0)
                     ' Interval comes from the registry: 600 ms if absent, 500 ms if not numeric. A
                     ' value below 1 throws, and the outer Catch exits.
                     If IsNumeric(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "Animation Interval", 600)) Then
@@ -144,7 +143,7 @@ Public Class Form2
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         SetBitmap(myImage, My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", 255))
-        myImage.SelectActiveFrame(d, i)
+        myImage.SelectActiveFrame(frameDimension, i)
         SetBitmap(myImage, My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\belrevik happy new year", "opacity pick", 255))
         i = i + 1
         ' Wraps after the last frame: with 4 frames, i runs 0, 1, 2, 3 and returns to 0.
