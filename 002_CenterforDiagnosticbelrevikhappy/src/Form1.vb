@@ -1,5 +1,3 @@
-Imports System.Net.Mime.MediaTypeNames
-
 ''' <summary>
 ''' Checks the stored settings on load, repairs missing or invalid ones, and looks online for a
 ''' newer version.
