@@ -527,8 +527,8 @@ namespace VelroTo
 
             if (CheckBox1.Checked)
             {
-                // OpenSubKey with writable true returns null if the key is absent; the shown code
-                // does not check for that before calling SetValue.
+                // OpenSubKey with writable true returns null if the key is absent; nothing checks
+                // for that before calling SetValue.
                 var cu = Registry.CurrentUser.OpenSubKey(@"SOFTWARE\Microsoft\Windows\CurrentVersion\Run", true);
                 // The Run entry holds the quoted exe path followed by the image path as typed,
                 // unquoted; the value is written once when the box is checked, so a later change
